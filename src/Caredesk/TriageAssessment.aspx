@@ -1,4 +1,4 @@
-<%@ Page Language="VB" AutoEventWireup="false" CodeFile="TriageAssessment.aspx.vb" Inherits="CareDesk_TriageAssessment" %>
+<%@ Page Language="VB" AutoEventWireup="false" CodeBehind="TriageAssessment.aspx.vb" Inherits="CareDesk_TriageAssessment" %>
 
 <!DOCTYPE html>
 
@@ -10,6 +10,8 @@
 <link href="../css/EMRStyle.css" rel="stylesheet" type="text/css" />
   <link rel="Stylesheet" href="../jqueryui/css/cupertino/jquery-ui-1.10.0.custom.css" type="text/css" />
      <link rel="stylesheet" href="../CSS/jquery.datetimepicker.css" type="text/css" media="all" />
+    <script src="../Scripts/jquery-1.10.2.min.js" type="text/javascript"></script>
+    <script src="../Scripts/TriageAssessment.js" type="text/javascript"></script>
     <script type="text/javascript">
         $(document).ready(function () {
             $(function () {
@@ -69,7 +71,7 @@
                 <asp:HiddenField ID="hdnSelectedTab" runat="server" Value="0" />
                 <div style="float: left; padding-top: 2px;">
                 </div>
-                <asp:UpdatePanel ID="updatepanel9" runat="server" style="float: right">
+                <asp:UpdatePanel ID="updatepanel9" runat="server">
                         <ContentTemplate>
                             <asp:Button ID="btnSave" runat="server" class="NewButton eventSave SaveRights" UseSubmitBehavior="False" Text="Save" value="Save" Style="margin-right: 25px; margin-left: 3px;" />
                         </ContentTemplate>
