@@ -32,6 +32,7 @@ Partial Class CareDesk_TriageAssessment
             LoadTriage()
             ' Set before SetMode, because LoadPatientDetails may overwrite it or reset it.
             hdnVsSlno.Value = Request.Item("VisitNo")
+            PageParameterSettings()
             SetMode()
 
         End If
