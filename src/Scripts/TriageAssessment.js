@@ -21,10 +21,16 @@ function ShowError(kind, text) {
     $('#divErrorMessage').text(info ? '' : text).attr('class', info ? '' : 'div' + kind + 'Message');
 }
 
-// Makes each radio reachable with Tab and chosen with Space or Enter.
+// Makes each radio reachable with Tab and Shift+Tab, which a browser otherwise stops on only one
+// radio of a group, and chosen with Space or Enter.
 $.fn.radioTabbable = function () {
-    return this.attr('tabindex', 0).on('keydown', function (e) {
-        if (e.which == 13 || e.which == 32) {
+    var radios = this;
+    return this.on('keydown', function (e) {
+        var next = radios.index(this) + (e.shiftKey ? -1 : 1);
+        if (e.which == 9 && next >= 0 && next < radios.length) {
+            e.preventDefault();
+            radios.eq(next).focus();
+        } else if (e.which == 13 || e.which == 32) {
             e.preventDefault();
             $(this).click();
         }
