@@ -14,7 +14,6 @@ Imports Npgsql
 Public Class TestCase
     Implements IDisposable
     Public Const BaseUrl As String = "http://127.0.0.1:8080/"
-    Public Const PageUrl As String = BaseUrl & "Caredesk/TriageAssessment.aspx"
     Public Shared ReadOnly LogFile As String = Path.Combine(AppContext.BaseDirectory, "../../../../src/App_Data/CareDesk.log")
 
     Public ReadOnly Id As String = Guid.NewGuid().ToString("N").Substring(0, 10)
@@ -32,8 +31,8 @@ Public Class TestCase
     End Sub
 
     ''' <summary>The page's query for the test's visit; Pt_No is the test's patient unless given.</summary>
-    Public Function Query(Optional ByVal visitDate As String = "05/12/2026", Optional ByVal ptNo As String = Nothing) As String
-        Return "Pt_No=" & If(ptNo, Me.PtNo) & "&VisitNo=" & Visit & "&DoCode=" & DocCode & "&VisitDate=" & visitDate
+    Public Function Query(Optional ByVal ptNo As String = Nothing) As String
+        Return "Pt_No=" & If(ptNo, Me.PtNo) & "&VisitNo=" & Visit & "&DoCode=" & DocCode & "&VisitDate=05/12/2026"
     End Function
 
     ''' <summary>Stores an ERASSESSMENT note of the visit and returns its NA_SLNO.</summary>

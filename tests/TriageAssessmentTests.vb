@@ -67,7 +67,7 @@ Public Class TriageAssessmentTests
     Public Sub SavingCreatesTheEntryThenUpdatesIt()
         Dim t As New TestCase
         Dim page = t.SignIn("U1")
-        page.Open(t.Query("05/12/2026"))
+        page.Open(t.Query())
         Dim html = page.Save("W")
         Assert.Contains("ShowError('Info','Data Saved');", html)
         Dim naSlno = CInt(TestCase.Scalar("SELECT na_slno FROM nurse_notes WHERE pt_no = $1", t.PtNo))

@@ -67,10 +67,10 @@ Namespace Cylaza.Mediware.CAS.Domain
         ''' Saves the visit's ER care desk note. PageMode 0 creates it and sets dto.NASlno; PageMode
         ''' 1 updates note dto.NASlno and keeps its author. The form name says which part of the
         ''' note is written: TRIAGEASSESSMENT writes the triage category and its date, when
-        ''' CATriageExist. The note is written in trans, or on a connection of its own when trans is
-        ''' Nothing. Returns True when the note is stored.
+        ''' CATriageExist. The page passes Nothing for details, which no part written here needs.
+        ''' Returns True when the note is stored.
         ''' </summary>
-        Public Function SaveERCareDeskNote(ByVal dto As CareDeskdto, ByVal trans As NpgsqlTransaction, ByVal formName As String) As Boolean
+        Public Function SaveERCareDeskNote(ByVal dto As CareDeskdto, ByVal details As Object, ByVal formName As String) As Boolean
             Dim writeTriage As Boolean = formName = "TRIAGEASSESSMENT" AndAlso dto.CATriageExist
             Dim sql As String
             If dto.PageMode = 0 Then
@@ -80,22 +80,17 @@ Namespace Cylaza.Mediware.CAS.Domain
                 sql = "UPDATE nurse_notes SET edit_date = @edit_date" & If(writeTriage, ", triage = @triage, triage_date = @triage_date", "") &
                       " WHERE na_slno = @na_slno AND na_type = @na_type RETURNING na_slno"
             End If
-            Dim conn As NpgsqlConnection = If(trans Is Nothing, NewConnection(), trans.Connection)
-            Try
-                Using cmd As New NpgsqlCommand(sql, conn, trans)
-                    cmd.Parameters.AddRange({Param("na_type", ERAssessment), Param("na_slno", dto.NASlno), Param("pt_no", dto.PatientNo),
-                        Param("vs_slno", dto.VisltSlNo), Param("visit_date", dto.VisitDate.Date), Param("visit_status", dto.VisitStatus),
-                        Param("doc_code", dto.DocCode), Param("ho_code", dto.MultiHospitalCode), Param("us_code", dto.UserCode),
-                        Param("ent_date", dto.ENT_DATE), Param("edit_date", dto.EditDate),
-                        Param("triage", If(writeTriage, dto.CATriage, Nothing)), Param("triage_date", If(writeTriage, CObj(dto.TRIAGE_DATE), Nothing))})
-                    Dim naSlno As Object = cmd.ExecuteScalar()
-                    If naSlno Is Nothing Then Return False
-                    dto.NASlno = CInt(naSlno)
-                    Return True
-                End Using
-            Finally
-                If trans Is Nothing Then conn.Dispose()
-            End Try
+            Using conn As NpgsqlConnection = NewConnection(), cmd As New NpgsqlCommand(sql, conn)
+                cmd.Parameters.AddRange({Param("na_type", ERAssessment), Param("na_slno", dto.NASlno), Param("pt_no", dto.PatientNo),
+                    Param("vs_slno", dto.VisltSlNo), Param("visit_date", dto.VisitDate.Date), Param("visit_status", dto.VisitStatus),
+                    Param("doc_code", dto.DocCode), Param("ho_code", dto.MultiHospitalCode), Param("us_code", dto.UserCode),
+                    Param("ent_date", dto.ENT_DATE), Param("edit_date", dto.EditDate),
+                    Param("triage", If(writeTriage, dto.CATriage, Nothing)), Param("triage_date", If(writeTriage, CObj(dto.TRIAGE_DATE), Nothing))})
+                Dim naSlno As Object = cmd.ExecuteScalar()
+                If naSlno Is Nothing Then Return False
+                dto.NASlno = CInt(naSlno)
+                Return True
+            End Using
         End Function
 
     End Class
