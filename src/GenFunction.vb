@@ -39,14 +39,13 @@ Public Class GenFunction
     End Sub
 
     ''' <summary>
-    ''' Reads text written in the given format, or in its date part alone, into result. Text in
-    ''' another form, such as DateTime.ToString(), is read as the current culture writes it.
+    ''' Reads text written in the given format into result. Text in another form, such as
+    ''' DateTime.ToString(), is read as the current culture writes it.
     ''' Returns False and leaves result as it was when the text is no date.
     ''' </summary>
     Public Function ConvertToDate(ByVal text As String, ByRef result As Date, ByVal format As String) As Boolean
         Dim value As Date
-        Dim formats() As String = {format, format.Split(" "c)(0)}
-        If Date.TryParseExact(text, formats, CultureInfo.InvariantCulture, DateTimeStyles.AllowWhiteSpaces, value) _
+        If Date.TryParseExact(text, format, CultureInfo.InvariantCulture, DateTimeStyles.AllowWhiteSpaces, value) _
             OrElse Date.TryParse(text, CultureInfo.CurrentCulture, DateTimeStyles.AllowWhiteSpaces, value) Then
             result = value
             Return True

@@ -330,7 +330,7 @@ Partial Class CareDesk_TriageAssessment
 
                 ' The triage fields are set only when a category was chosen.
                 If hdnTriage.Value <> "" Then
-                    objGenFun.ConvertToDate(Request.Item("VisitDate"), _objCareDeskdto.TRIAGE_DATE, "dd/MM/yyyy HH:mm:ss")
+                    objGenFun.ConvertToDate(Request.Item("VisitDate"), _objCareDeskdto.TRIAGE_DATE, "dd/MM/yyyy")
                     _objCareDeskdto.CATriageExist = True
                     _objCareDeskdto.CATriage = hdnTriage.Value
                 End If
