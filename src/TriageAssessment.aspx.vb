@@ -304,8 +304,8 @@ Partial Class CareDesk_TriageAssessment
     End Sub
 
 
-    'This function is used to Fill the CareDesk Dto
-    Sub FillCareDeskDTO()
+    'This function is used to Fill the CareDesk Dto. Returns False when filling failed.
+    Function FillCareDeskDTO() As Boolean
         Dim objGenFun As New GenFunction
         Try
 
@@ -336,11 +336,13 @@ Partial Class CareDesk_TriageAssessment
                 End If
 
             End If
+            Return True
 
         Catch sqlex As Exception
             objGenFun.AddToLogFile("Method : " + System.Reflection.MethodBase.GetCurrentMethod().Name + " , Exception: " + sqlex.Message + " Exception Path : " + Web.HttpContext.Current.Request.RawUrl, sqlex, "", "")
+            Return False
         End Try
-    End Sub
+    End Function
 
     'loading Previous Assessments
     Public Sub LoadValuestoControls(ByVal dtAssessment As DataTable)
@@ -402,9 +404,9 @@ Partial Class CareDesk_TriageAssessment
         End If
 
         If hdnTriage.Value <> "" Then
-            FillCareDeskDTO()
+            Dim filled As Boolean = FillCareDeskDTO()
 
-            If Request.Item("Pt_No").Length > 0 Then
+            If filled AndAlso Request.Item("Pt_No").Length > 0 Then
 
                 Dim Istrue As Boolean = _objCaredeskBLL.SaveERCareDeskNote(_objCareDeskdto, Nothing, "TRIAGEASSESSMENT")
 
@@ -416,7 +418,7 @@ Partial Class CareDesk_TriageAssessment
                     _genFun.RunScript((Me), "document.location.reload();", False)
                 End If
             Else
-                ' Reached when Pt_No is empty, and no save is attempted.
+                ' Reached when Pt_No is empty or the DTO could not be filled, and no save is attempted.
                 _genFun.RunScript((Me), "ShowError('Error','Unable to save triage assessments');", False)
             End If
         End If

@@ -93,6 +93,8 @@ Public Class TriageAssessmentTests
         Assert.Contains("ShowError('Warning','Please select triage category');", page.Save(""))
         page.Open(t.Query(ptNo:=""))
         Assert.Contains("ShowError('Error','Unable to save triage assessments');", page.Save("W"))
+        page.Open("VisitNo=" & t.Visit & "&DoCode=" & t.DocCode & "&VisitDate=05/12/2026")
+        Assert.Contains("ShowError('Error','Unable to save triage assessments');", page.Save("W"))
         Assert.Equal(0L, TestCase.Scalar("SELECT count(*) FROM nurse_notes WHERE vs_slno = $1", t.Visit))
     End Sub
 
