@@ -264,7 +264,7 @@ Partial Class CareDesk_TriageAssessment
             Dim dt2 As DataTable
             Dim dt3 As DataTable
 
-            dt1 = _objCaredeskBLL.LoadPrevNextAsssessments(ENT_date, NaSlno, PrevData, Request.Item("pt_no"), Request.Item("DoCode"), "ERASSESSMENT")
+            dt1 = _objCaredeskBLL.LoadPrevNextAssessments(ENT_date, NaSlno, PrevData, Request.Item("pt_no"), Request.Item("DoCode"), "ERASSESSMENT")
             dt2 = _objCaredeskBLL.GetPainAssessments(NaSlno)
             dt3 = _objCaredeskBLL.GetERNursesNotes(NaSlno, PrevData, Request.Item("pt_no"), Request.Item("DoCode"))
 
@@ -322,7 +322,7 @@ Partial Class CareDesk_TriageAssessment
 
                 _objCareDeskdto.PageMode = Convert.ToInt32(hdnPageMode.Value)
                 _objCareDeskdto.VisitStatus = Request.Item("VisitStatus")
-                _objCareDeskdto.VisltSlNo = hdnVsSlno.Value
+                _objCareDeskdto.VisitSlNo = hdnVsSlno.Value
                 _objCareDeskdto.NACode = hdnNaCode.Value
                 _objCareDeskdto.NASlno = hdnNaSlno.Value
                 objGenFun.ConvertToDate(System.DateTime.Now.ToString(), _objCareDeskdto.ENT_DATE, "dd/MM/yyyy")
@@ -413,7 +413,7 @@ Partial Class CareDesk_TriageAssessment
                 If Istrue Then
                     ' Reopens the page with the saved entry's keys, so the next load shows what
                     ' was stored.
-                    _genFun.RunScript((Me), "window.open('TriageAssessment.aspx?NASLNO=" & QueryValue(_objCareDeskdto.NASlno) & "&VisitDate=" & QueryValue(_objCareDeskdto.VisitDate.ToString("dd/MM/yyyy")) & "&Pt_No=" & QueryValue(_objCareDeskdto.PatientNo) & "&VisitNo=" & QueryValue(_objCareDeskdto.VisltSlNo) & "&DoCode=" & QueryValue(_objCareDeskdto.DocCode) & "','_self')", True)
+                    _genFun.RunScript((Me), "window.open('TriageAssessment.aspx?NASLNO=" & QueryValue(_objCareDeskdto.NASlno) & "&VisitDate=" & QueryValue(_objCareDeskdto.VisitDate.ToString("dd/MM/yyyy")) & "&Pt_No=" & QueryValue(_objCareDeskdto.PatientNo) & "&VisitNo=" & QueryValue(_objCareDeskdto.VisitSlNo) & "&DoCode=" & QueryValue(_objCareDeskdto.DocCode) & "','_self')", True)
                     _genFun.RunScript((Me), "ShowError('Info','Data Saved');", False)
                     _genFun.RunScript((Me), "document.location.reload();", False)
                 End If

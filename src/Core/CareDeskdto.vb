@@ -12,7 +12,7 @@ Namespace Cylaza.Mediware.CAS.Core
         Public Property PageMode As Integer
         Public Property VisitDate As Date
         Public Property VisitStatus As String
-        Public Property VisltSlNo As String
+        Public Property VisitSlNo As String
         Public Property NACode As Integer
         ''' <summary>The note's serial number; a save in PageMode 0 sets it.</summary>
         Public Property NASlno As Integer

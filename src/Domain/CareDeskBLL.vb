@@ -28,7 +28,7 @@ Namespace Cylaza.Mediware.CAS.Domain
         ''' Note naSlno of the given type; with prevData "Previous", the patient's latest note of
         ''' that type instead, which the caller asks for when the visit has none of its own.
         ''' </summary>
-        Public Function LoadPrevNextAsssessments(ByVal entDate As Date, ByVal naSlno As Integer, ByVal prevData As String, ByVal ptNo As String, ByVal doCode As String, ByVal naType As String) As DataTable
+        Public Function LoadPrevNextAssessments(ByVal entDate As Date, ByVal naSlno As Integer, ByVal prevData As String, ByVal ptNo As String, ByVal doCode As String, ByVal naType As String) As DataTable
             Dim filter As String = If(prevData = "Previous", "pt_no = @pt_no", "na_slno = @na_slno")
             Return GetTable("SELECT " & NoteColumns & " FROM nurse_notes WHERE na_type = @na_type AND " & filter &
                             " ORDER BY ent_date DESC, na_slno DESC LIMIT 1",
@@ -82,7 +82,7 @@ Namespace Cylaza.Mediware.CAS.Domain
             End If
             Using conn As NpgsqlConnection = NewConnection(), cmd As New NpgsqlCommand(sql, conn)
                 cmd.Parameters.AddRange({Param("na_type", ERAssessment), Param("na_slno", dto.NASlno), Param("pt_no", dto.PatientNo),
-                    Param("vs_slno", dto.VisltSlNo), Param("visit_date", dto.VisitDate.Date), Param("visit_status", dto.VisitStatus),
+                    Param("vs_slno", dto.VisitSlNo), Param("visit_date", dto.VisitDate.Date), Param("visit_status", dto.VisitStatus),
                     Param("doc_code", dto.DocCode), Param("ho_code", dto.MultiHospitalCode), Param("us_code", dto.UserCode),
                     Param("ent_date", dto.ENT_DATE), Param("edit_date", dto.EditDate),
                     Param("triage", If(writeTriage, dto.CATriage, Nothing)), Param("triage_date", If(writeTriage, CObj(dto.TRIAGE_DATE), Nothing))})
