@@ -398,28 +398,26 @@ Partial Class CareDesk_TriageAssessment
         Dim objGenFun As New GenFunction
         ' Nothing is saved until a category has been chosen.
         If hdnTriage.Value = "" Then
-            _genFun.RunScript((Me), "ShowError('Warning','Please select triage category');", False)
-            _genFun.RunScript((Me), "TriageMast();", True)
+            _genFun.RunScript(Me, "ShowError('Warning','Please select triage category');", False)
+            _genFun.RunScript(Me, "TriageMast();", True)
             Exit Sub
         End If
 
         If hdnTriage.Value <> "" Then
-            Dim filled As Boolean = FillCareDeskDTO()
-
-            If filled AndAlso Request.Item("Pt_No").Length > 0 Then
+            If FillCareDeskDTO() AndAlso Request.Item("Pt_No").Length > 0 Then
 
                 Dim Istrue As Boolean = _objCaredeskBLL.SaveERCareDeskNote(_objCareDeskdto, Nothing, "TRIAGEASSESSMENT")
 
                 If Istrue Then
                     ' Reopens the page with the saved entry's keys, so the next load shows what
                     ' was stored.
-                    _genFun.RunScript((Me), "window.open('TriageAssessment.aspx?NASLNO=" & QueryValue(_objCareDeskdto.NASlno) & "&VisitDate=" & QueryValue(_objCareDeskdto.VisitDate.ToString("dd/MM/yyyy")) & "&Pt_No=" & QueryValue(_objCareDeskdto.PatientNo) & "&VisitNo=" & QueryValue(_objCareDeskdto.VisitSlNo) & "&DoCode=" & QueryValue(_objCareDeskdto.DocCode) & "','_self')", True)
-                    _genFun.RunScript((Me), "ShowError('Info','Data Saved');", False)
-                    _genFun.RunScript((Me), "document.location.reload();", False)
+                    _genFun.RunScript(Me, "window.open('TriageAssessment.aspx?NASLNO=" & QueryValue(_objCareDeskdto.NASlno) & "&VisitDate=" & QueryValue(_objCareDeskdto.VisitDate.ToString("dd/MM/yyyy")) & "&Pt_No=" & QueryValue(_objCareDeskdto.PatientNo) & "&VisitNo=" & QueryValue(_objCareDeskdto.VisitSlNo) & "&DoCode=" & QueryValue(_objCareDeskdto.DocCode) & "','_self')", True)
+                    _genFun.RunScript(Me, "ShowError('Info','Data Saved');", False)
+                    _genFun.RunScript(Me, "document.location.reload();", False)
                 End If
             Else
                 ' Reached when Pt_No is empty or the DTO could not be filled, and no save is attempted.
-                _genFun.RunScript((Me), "ShowError('Error','Unable to save triage assessments');", False)
+                _genFun.RunScript(Me, "ShowError('Error','Unable to save triage assessments');", False)
             End If
         End If
     End Sub
