@@ -43,7 +43,6 @@ Partial Class CareDesk_TriageAssessment
         Dim objSetDL As New Cylaza.Mediware.CAS.Domain.CASettingsBLL
         Dim dt As New DataTable
         Dim str As New StringBuilder
-        Dim i As Integer = 1
         dt = objSetDL.LoadTriageMaster("")
 
         ' With no configured categories, the fixed divtriage block is shown instead and shifted
@@ -53,7 +52,6 @@ Partial Class CareDesk_TriageAssessment
             divtriage.Visible = False
             divtriagemaster.Visible = True
 
-            Dim table As New HtmlTable
             For Each dr As DataRow In dt.Rows
 
                 ' Only the codes I, O, W, D and E produce a button, and rows with any other code
@@ -76,7 +74,6 @@ Partial Class CareDesk_TriageAssessment
                     str.AppendLine("<input type='radio' class='triageRadio' id='OPtExptnt' value='" & dr("TriageDefault") & "'  name='OPtTriage'/>")
                     str.AppendLine("<label for='OPtExptnt' class='TriageLblStyle' style='background-color:" & dr("color") & ";color:" & dr("FontColor") & ";cursor:pointer;border:1px solid;border-color:" & dr("color") & "'><b>" & dr("TriageName") & "</b></label>")
                 End If
-                i += 1
             Next
 
             str.AppendLine("<br/>")
@@ -135,14 +132,11 @@ Partial Class CareDesk_TriageAssessment
         End If
     End Sub
     Public Sub LoadPatientDetails()
-        Dim IPDL As New Cylaza.Mediware.CAS.Domain.InPatientBLL
-
         Dim DocCode As String
         Dim ptno As String = Request.Item("Pt_No")
         DocCode = Request.Item("DoCode")
         Dim dtPtDetails As New DataTable()
         Dim ptname As String
-        Dim dt As New DataTable
         Dim dtNARecords As New DataTable
         Dim VisitNo As String
         Dim Ent_Date As Date
@@ -346,11 +340,6 @@ Partial Class CareDesk_TriageAssessment
 
     'loading Previous Assessments
     Public Sub LoadValuestoControls(ByVal dtAssessment As DataTable)
-        Dim objnewDL As New Cylaza.Mediware.CAS.Domain.CANewRegistrationBLL
-        Dim _objNurseStationBLL As New Cylaza.Mediware.CAS.Domain.NurseStationBLL()
-        Dim dtTriage As New DataTable
-        Dim dtPainAsmt As New DataTable
-        Dim dtPtComplaints As New DataTable
         Try
             Dim dr As DataRow
             dr = dtAssessment.Rows(0)
@@ -395,7 +384,6 @@ Partial Class CareDesk_TriageAssessment
     End Sub
 
     Protected Sub btnSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSave.Click
-        Dim objGenFun As New GenFunction
         ' Nothing is saved until a category has been chosen.
         If hdnTriage.Value = "" Then
             _genFun.RunScript(Me, "ShowError('Warning','Please select triage category');", False)
